@@ -51,7 +51,7 @@ Module MyMain
         Do
             With MYUSER.MYFASTVGAANIMATION.MYFASTVGA : .StartSynchronisation()
                 CogMoveAll(DualPlayField)
-                MYUSER.MYFASTVGAANIMATION.MYFASTVGA.TextAusgabe(0, 5, "Default Test", TRUE, FALSE)
+                .TextAusgabe(0, 5, "Default Test", TRUE, FALSE)
                 .EndeSynchronisation(MYUSER.GetPictureG, 40)
             End With : ok = MYUSER.CheckViewPort : Loop Until ok Or LevelEnd
     End Sub
